@@ -44,6 +44,10 @@ Module Program
         mainWindow.Controls.Add(progress)
         mainWindow.Controls.Add(status)
 
+        glob.StatusBar = status
+        glob.ProgressBar = progress
+        ' Mono's default for an exception in a window procedure is to close every form.
+        AddHandler Application.ThreadException, Sub(sender, e) Console.Error.WriteLine(e.Exception)
         Dim sync As New PelreNor.ClsSynchronise(glob)
         AddHandler mainWindow.Shown,
             Sub()

@@ -18,10 +18,8 @@ CREATE TABLE User_ (
     ID INTEGER PRIMARY KEY, ServerID INTEGER, Username VARCHAR(50), Password VARCHAR(50),
     Fullname VARCHAR(100), Modified DATETIME, Field7 TEXT, Field8 TEXT, Field9 TEXT, Field10 TEXT
 );
-CREATE TABLE User_temp (
-    ID INTEGER PRIMARY KEY, ServerID INTEGER, Username VARCHAR(50), Password VARCHAR(50),
-    Fullname VARCHAR(100), Modified DATETIME, Field7 TEXT, Field8 TEXT, Field9 TEXT, Field10 TEXT
-);
+CREATE TABLE User_temp AS SELECT * FROM User_ WHERE 0;
+
 CREATE TABLE Farm (
     ID INTEGER PRIMARY KEY, ServerID INTEGER, UserID INTEGER, Name VARCHAR(100),
     Purchase BIT DEFAULT 0, FreeAreaYearsUsed INTEGER DEFAULT 0,
@@ -36,44 +34,26 @@ CREATE TABLE Farm (
     Field42 TEXT, Field43 TEXT, Field44 TEXT, Field45 TEXT, Field46 TEXT, Field47 TEXT,
     Field48 TEXT, Field49 TEXT
 );
-CREATE TABLE Farm_temp (
-    ID INTEGER PRIMARY KEY, ServerID INTEGER, UserID INTEGER, Name VARCHAR(100),
-    Purchase BIT DEFAULT 0, FreeAreaYearsUsed INTEGER DEFAULT 0,
-    FreeAreaAllowance INTEGER DEFAULT 0, NoOfLicensesReqd INTEGER DEFAULT 0,
-    LicenseExpiry DATETIME, Modified DATETIME, License_Full INTEGER DEFAULT 0,
-    License_UpgradeToFull INTEGER DEFAULT 0, License_UpgradeToPhysical INTEGER DEFAULT 0,
-    License_AnnualReports INTEGER DEFAULT 0, Field15 TEXT, Field16 TEXT, Field17 TEXT,
-    Field18 TEXT, Field19 TEXT, Field20 TEXT, Field21 TEXT, Field22 TEXT, Field23 TEXT,
-    Field24 TEXT, Field25 TEXT, Field26 TEXT, Field27 TEXT, Field28 TEXT, Field29 TEXT,
-    Field30 TEXT, Field31 TEXT, Field32 TEXT, Field33 TEXT, Field34 TEXT, Field35 TEXT,
-    Field36 TEXT, Field37 TEXT, Field38 TEXT, Field39 TEXT, Field40 TEXT, Field41 TEXT,
-    Field42 TEXT, Field43 TEXT, Field44 TEXT, Field45 TEXT, Field46 TEXT, Field47 TEXT,
-    Field48 TEXT, Field49 TEXT
-);
+CREATE TABLE Farm_temp AS SELECT * FROM Farm WHERE 0;
+
 CREATE TABLE Group_ (
     ID INTEGER PRIMARY KEY, ServerID INTEGER, GroupTypeID INTEGER, Name VARCHAR(100),
     Modified DATETIME, Field6 TEXT, Field7 TEXT
 );
-CREATE TABLE Group_temp (
-    ID INTEGER PRIMARY KEY, ServerID INTEGER, GroupTypeID INTEGER, Name VARCHAR(100),
-    Modified DATETIME, Field6 TEXT, Field7 TEXT
-);
+CREATE TABLE Group_temp AS SELECT * FROM Group_ WHERE 0;
+
 CREATE TABLE FarmGroup (
     ID INTEGER PRIMARY KEY, FarmID INTEGER, GroupID INTEGER, FarmOK BIT DEFAULT 0,
     GroupOK BIT DEFAULT 0, Modified DATETIME, Field7 TEXT, Field8 TEXT, Field9 TEXT, Field10 TEXT
 );
-CREATE TABLE FarmGroup_temp (
-    ID INTEGER PRIMARY KEY, FarmID INTEGER, GroupID INTEGER, FarmOK BIT DEFAULT 0,
-    GroupOK BIT DEFAULT 0, Modified DATETIME, Field7 TEXT, Field8 TEXT, Field9 TEXT, Field10 TEXT
-);
+CREATE TABLE FarmGroup_temp AS SELECT * FROM FarmGroup WHERE 0;
+
 CREATE TABLE Year2 (
     ID INTEGER PRIMARY KEY, YearID INTEGER, Modified DATETIME, Field4 TEXT, Field5 TEXT,
     Field6 TEXT, Field7 TEXT
 );
-CREATE TABLE Year2_temp (
-    ID INTEGER PRIMARY KEY, YearID INTEGER, Modified DATETIME, Field4 TEXT, Field5 TEXT,
-    Field6 TEXT, Field7 TEXT
-);
+CREATE TABLE Year2_temp AS SELECT * FROM Year2 WHERE 0;
+
 CREATE TABLE [Year] (
     ID INTEGER PRIMARY KEY, FarmID INTEGER, Name VARCHAR(50), Calculate BIT DEFAULT 0,
     Calculated BIT DEFAULT 0, IsFreeArea BIT DEFAULT 0, Modified DATETIME, Field8 TEXT,
@@ -90,59 +70,37 @@ CREATE TABLE [Year] (
     Field69 TEXT, Field70 TEXT, Field71 TEXT, Field72 TEXT, Field73 TEXT, Field74 TEXT,
     Field75 TEXT
 );
-CREATE TABLE Year_temp (
-    ID INTEGER PRIMARY KEY, FarmID INTEGER, Name VARCHAR(50), Calculate BIT DEFAULT 0,
-    Calculated BIT DEFAULT 0, IsFreeArea BIT DEFAULT 0, Modified DATETIME, Field8 TEXT,
-    Field9 TEXT, Field10 TEXT, Field11 TEXT, Field12 TEXT, Field13 TEXT, Field14 TEXT,
-    Field15 TEXT, Field16 TEXT, Field17 TEXT, Field18 TEXT, Field19 TEXT, Field20 TEXT,
-    Field21 TEXT, Field22 TEXT, Field23 TEXT, Field24 TEXT, Field25 TEXT, Field26 TEXT,
-    Field27 TEXT, Field28 TEXT, Field29 TEXT, Field30 TEXT, Field31 TEXT, Field32 TEXT,
-    Field33 TEXT, Field34 TEXT, Field35 TEXT, Field36 TEXT, Field37 TEXT, Field38 TEXT,
-    Field39 TEXT, Field40 TEXT, Field41 TEXT, Field42 TEXT, Field43 TEXT, Field44 TEXT,
-    Field45 TEXT, Field46 TEXT, Field47 TEXT, Field48 TEXT, Field49 TEXT, Field50 TEXT,
-    Field51 TEXT, Field52 TEXT, Field53 TEXT, Field54 TEXT, Field55 TEXT, Field56 TEXT,
-    Field57 TEXT, Field58 TEXT, Field59 TEXT, Field60 TEXT, Field61 TEXT, Field62 TEXT,
-    Field63 TEXT, Field64 TEXT, Field65 TEXT, Field66 TEXT, Field67 TEXT, Field68 TEXT,
-    Field69 TEXT, Field70 TEXT, Field71 TEXT, Field72 TEXT, Field73 TEXT, Field74 TEXT,
-    Field75 TEXT
-);
+CREATE TABLE Year_temp AS SELECT * FROM [Year] WHERE 0;
+
 CREATE TABLE DynamicFieldYear (
     ID INTEGER PRIMARY KEY, YearID INTEGER, DynamicFieldID INTEGER, Value VARCHAR(255),
     Modified DATETIME, Field6 TEXT, Field7 TEXT
 );
-CREATE TABLE DynamicFieldYear_temp (
-    ID INTEGER PRIMARY KEY, YearID INTEGER, DynamicFieldID INTEGER, Value VARCHAR(255),
-    Modified DATETIME, Field6 TEXT, Field7 TEXT
-);
+CREATE TABLE DynamicFieldYear_temp AS SELECT * FROM DynamicFieldYear WHERE 0;
+
 CREATE TABLE DynamicFieldCategoryYear (
     ID INTEGER PRIMARY KEY, YearID INTEGER, DynamicFieldCategoryID INTEGER, Value VARCHAR(255),
     Modified DATETIME, Field6 TEXT, Field7 TEXT, Field8 TEXT
 );
-CREATE TABLE DynamicFieldCategoryYear_temp (
-    ID INTEGER PRIMARY KEY, YearID INTEGER, DynamicFieldCategoryID INTEGER, Value VARCHAR(255),
-    Modified DATETIME, Field6 TEXT, Field7 TEXT, Field8 TEXT
-);
+CREATE TABLE DynamicFieldCategoryYear_temp AS SELECT * FROM DynamicFieldCategoryYear WHERE 0;
+
 CREATE TABLE DynamicFieldSubCategoryYear (
     ID INTEGER PRIMARY KEY, YearID INTEGER, DynamicFieldSubCategoryID INTEGER, Value VARCHAR(255),
     Modified DATETIME, Field6 TEXT, Field7 TEXT
 );
-CREATE TABLE DynamicFieldSubCategoryYear_temp (
-    ID INTEGER PRIMARY KEY, YearID INTEGER, DynamicFieldSubCategoryID INTEGER, Value VARCHAR(255),
-    Modified DATETIME, Field6 TEXT, Field7 TEXT
-);
+CREATE TABLE DynamicFieldSubCategoryYear_temp AS SELECT * FROM DynamicFieldSubCategoryYear WHERE 0;
+
 CREATE TABLE DynamicFieldYearMonth (
     ID INTEGER PRIMARY KEY, YearID INTEGER, DynamicFieldID INTEGER, Modified DATETIME, Field5 TEXT,
     Field6 TEXT, Field7 TEXT, Field8 TEXT, Field9 TEXT, Field10 TEXT, Field11 TEXT, Field12 TEXT,
     Field13 TEXT, Field14 TEXT, Field15 TEXT, Field16 TEXT, Field17 TEXT, Field18 TEXT
 );
-CREATE TABLE DynamicFieldYearMonth_temp (
-    ID INTEGER PRIMARY KEY, YearID INTEGER, DynamicFieldID INTEGER, Modified DATETIME, Field5 TEXT,
-    Field6 TEXT, Field7 TEXT, Field8 TEXT, Field9 TEXT, Field10 TEXT, Field11 TEXT, Field12 TEXT,
-    Field13 TEXT, Field14 TEXT, Field15 TEXT, Field16 TEXT, Field17 TEXT, Field18 TEXT
-);
+CREATE TABLE DynamicFieldYearMonth_temp AS SELECT * FROM DynamicFieldYearMonth WHERE 0;
+
 
 INSERT INTO zsysSynchModifications VALUES ('GroupType', '2000-01-01 00:00:00', -1, 8);
 INSERT INTO zsysSynchModifications VALUES ('LicenseSettings', '2000-01-01 00:00:00', -1, 9);
+INSERT INTO zsysSynchModifications VALUES ('zsysSynchModifications', '2000-01-01 00:00:00', -1, 10);
 INSERT INTO zsysSynchModifications VALUES ('User_', '2000-01-01 00:00:00', 0, 0);
 INSERT INTO zsysSynchModifications VALUES ('Farm', '2000-01-01 00:00:00', 0, 1);
 INSERT INTO zsysSynchModifications VALUES ('Group_', '2000-01-01 00:00:00', 0, 2);

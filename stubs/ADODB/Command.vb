@@ -30,11 +30,25 @@ Namespace ADODB
     End Class
 
     Public Class Parameters
-        Implements IEnumerable
-        Friend ReadOnly List As New List(Of Parameter)
+        Inherits Collection(Of Parameter)
+
+        Public Sub New()
+            MyBase.New(Function(p) p.Name)
+        End Sub
 
         Public Sub Append(ByVal [Object] As Object)
             List.Add([Object])
+        End Sub
+    End Class
+
+    ''' <summary>ADO's collections: Count, and items by ordinal or by name ignoring case.</summary>
+    Public MustInherit Class Collection(Of T As Class)
+        Implements IEnumerable
+        Friend ReadOnly List As New List(Of T)
+        Private ReadOnly itemName As Func(Of T, String)
+
+        Protected Sub New(ByVal itemName As Func(Of T, String))
+            Me.itemName = itemName
         End Sub
 
         Public ReadOnly Property Count As Integer
@@ -43,13 +57,12 @@ Namespace ADODB
             End Get
         End Property
 
-        ' By ordinal, or by name ignoring case.
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Parameter
+        Default Public ReadOnly Property Item(ByVal Index As Object) As T
             Get
-                Dim p = If(TypeOf Index Is String, List.Find(Function(x) String.Equals(x.Name, CStr(Index), StringComparison.OrdinalIgnoreCase)),
-                           If(CInt(Index) >= 0 AndAlso CInt(Index) < List.Count, List(CInt(Index)), Nothing))
-                If p Is Nothing Then Throw New IndexOutOfRangeException(NotFound)
-                Return p
+                Dim found = If(TypeOf Index Is String, List.Find(Function(x) String.Equals(itemName(x), CStr(Index), StringComparison.OrdinalIgnoreCase)),
+                               If(CInt(Index) >= 0 AndAlso CInt(Index) < List.Count, List(CInt(Index)), Nothing))
+                If found Is Nothing Then Throw New IndexOutOfRangeException(NotFound)
+                Return found
             End Get
         End Property
 

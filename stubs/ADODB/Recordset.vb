@@ -257,28 +257,11 @@ Namespace ADODB
     End Class
 
     Public Class Fields
-        Implements IEnumerable
-        Friend ReadOnly List As New List(Of Field)
+        Inherits Collection(Of Field)
 
-        Public ReadOnly Property Count As Integer
-            Get
-                Return List.Count
-            End Get
-        End Property
-
-        ' By ordinal, or by name ignoring case.
-        Default Public ReadOnly Property Item(ByVal Index As Object) As Field
-            Get
-                Dim f = If(TypeOf Index Is String, List.Find(Function(x) String.Equals(x.Name, CStr(Index), StringComparison.OrdinalIgnoreCase)),
-                           If(CInt(Index) >= 0 AndAlso CInt(Index) < List.Count, List(CInt(Index)), Nothing))
-                If f Is Nothing Then Throw New IndexOutOfRangeException(NotFound)
-                Return f
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
-        End Function
+        Public Sub New()
+            MyBase.New(Function(f) f.Name)
+        End Sub
     End Class
 
     Public Class Field

@@ -1,6 +1,6 @@
 ' Stand-in for the product's synchronisation server, the business object RocketBusObj.CBO that the
 ' client reaches through RDS or makes directly. It keeps its own tables in a SQLite file (the
-' environment variable ROCKETBUSOBJ_DB names it; else RocketBusObj.db3 beside this assembly), made
+' environment variable ROCKETBUSOBJ_DB names it; else RocketBusObj.db3 in the program's folder), made
 ' from ServerDatabase.sql when absent, and answers every call from those tables through the ADO
 ' stand-in. The licence server (UpdateLicenses) always refuses; billing (PROC_INS_ACC_TRANSACTION)
 ' answers insufficient credit unless a test itself sets TransactionsComplete.
@@ -21,7 +21,7 @@
 
     Public Sub New()
         Dim file As String = Environment.GetEnvironmentVariable("ROCKETBUSOBJ_DB")
-        Dim folder As String = Path.GetDirectoryName(GetType(CBO).Assembly.Location)
+        Dim folder As String = AppDomain.CurrentDomain.BaseDirectory
         If String.IsNullOrEmpty(file) Then file = Path.Combine(folder, "RocketBusObj.db3")
         If Not IO.File.Exists(file) Then
             Using db As New Mono.Data.Sqlite.SqliteConnection("Data Source=" & file)

@@ -83,6 +83,7 @@ CREATE TABLE DynamicFieldYearMonth (
 
 INSERT INTO zsysSynchModifications VALUES ('GroupType', '2026-12-01 09:00:00', -1, 8);
 INSERT INTO zsysSynchModifications VALUES ('LicenseSettings', '2026-12-01 09:00:00', -1, 9);
+INSERT INTO zsysSynchModifications VALUES ('zsysSynchModifications', '2026-12-01 09:00:00', -1, 10);
 INSERT INTO zsysSynchModifications VALUES ('User_', '2000-01-01 00:00:00', 0, 0);
 INSERT INTO zsysSynchModifications VALUES ('Farm', '2000-01-01 00:00:00', 0, 1);
 INSERT INTO zsysSynchModifications VALUES ('Group_', '2000-01-01 00:00:00', 0, 2);
