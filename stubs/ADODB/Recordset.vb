@@ -148,18 +148,16 @@ Namespace ADODB
             Next
         End Sub
 
-        ' Criteria "Field=value" (value plain, 'quoted' or #dated#); searches from the current row on.
-        ' Not found: EOF going forward, BOF going backward.
+        ' Criteria "Field=value" (value plain, 'quoted' or #dated#); searches forward from the current
+        ' row, after skipping SkipRecords; not found: EOF.
         Public Sub Find(ByVal Criteria As String, Optional ByVal SkipRecords As Integer = 0, Optional ByVal SearchDirection As SearchDirectionEnum = SearchDirectionEnum.adSearchForward, Optional ByVal Start As Object = Nothing) Implements Recordset.Find
             CheckOpen()
             Dim c = Criterion(Criteria)
-            Dim stp = If(SearchDirection = SearchDirectionEnum.adSearchBackward, -1, 1)
-            Dim i = pos + SkipRecords * stp
-            i = If(stp = 1, Math.Max(i, 0), Math.Min(i, view.Count - 1))
-            Do While i >= 0 AndAlso i < view.Count AndAlso Not Matches(view(i).Values(c.Key), c.Value)
-                i += stp
+            Dim i = Math.Max(pos + SkipRecords, 0)
+            Do While i < view.Count AndAlso Not Matches(view(i).Values(c.Key), c.Value)
+                i += 1
             Loop
-            pos = Math.Max(Math.Min(i, view.Count), -1)
+            pos = i
         End Sub
 
         ' A criteria string "Field=value [AND Field=value ...]" shows only the matching rows; "" or 0 shows all.
