@@ -46,8 +46,9 @@ Module Program
 
         glob.StatusBar = status
         glob.ProgressBar = progress
-        ' Mono's default for an exception in a window procedure is to close every form.
-        AddHandler Application.ThreadException, Sub(sender, e) Console.Error.WriteLine(e.Exception)
+        ' Mono's default for an exception in a window procedure is to close every form. The progress
+        ' window's thread, still closing when the program ends, is aborted: that is no failure.
+        AddHandler Application.ThreadException, Sub(sender, e) If Not TypeOf e.Exception Is Threading.ThreadAbortException Then Console.Error.WriteLine(e.Exception)
         Dim sync As New PelreNor.ClsSynchronise(glob)
         AddHandler mainWindow.Shown,
             Sub()

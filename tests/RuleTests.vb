@@ -146,6 +146,23 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub SyncKeepsTheLaterChangeOfARowOnBothSides()
+        Host.Run(
+            Sub(h)
+                h.Retrieve()
+                h.Server("UPDATE [Year] SET Name = '2025-revised', Modified = '2026-12-15 09:00:00' WHERE ID = 1")
+                h.Local("UPDATE Farm SET Name = 'North Farm renamed', Modified = '2026-12-15 10:00:00' WHERE ID = 1")
+                h.NextJob()
+                h.Glob.Settings.LockDown = 1
+                h.Answer("incomplete Synch", "OK")
+                h.RunSync()
+                Dim rows As String = "SELECT Name FROM [Year] WHERE ID = 1 UNION ALL SELECT Name FROM Farm WHERE ID = 1"
+                Assert.Equal("2025-revised" & NL & "North Farm renamed", h.Server(rows))
+                Assert.Equal(h.Server(rows), h.Local(rows))
+            End Sub)
+    End Sub
+
+    <Fact>
     Public Sub MoreStaticTablesOnTheServerReplaceTheLocalList()
         Host.Run(
             Sub(h)

@@ -126,8 +126,9 @@
     End Function
 
     ''' <summary>
-    ''' Keeps the client's changed rows of the table, marks the user as being synchronised by this
-    ''' instance and returns that user's rows: RecordCount, then the table's fields.
+    ''' Keeps the client's new rows of the table and those it changed later than the server, marks the
+    ''' user as being synchronised by this instance and returns that user's rows: RecordCount, then the
+    ''' table's fields.
     ''' </summary>
     Public Function SynchServer(ByVal connection As String, ByVal key As String, ByVal instance As String, ByVal table As String, ByVal localRows As ADODB.Recordset, ByVal retrieveUser As Boolean, ByRef errorText As String) As Object
         Dim userID As Integer = login(connection, key, errorText)
@@ -218,8 +219,9 @@
         For i As Integer = 0 To rows.Fields.Count - 1
             names.Add("[" & rows.Fields(i).Name & "]")
         Next
-        Dim sql As String = "INSERT OR REPLACE INTO [" & table & "] (" & String.Join(", ", names) & ") VALUES (" &
-            String.Join(", ", names.Select(Function(n) "?")) & ")"
+        Dim sql As String = "INSERT INTO [" & table & "] (" & String.Join(", ", names) & ") VALUES (" &
+            String.Join(", ", names.Select(Function(n) "?")) & ") ON CONFLICT (ID) DO UPDATE SET " &
+            String.Join(", ", names.Select(Function(n) n & " = excluded." & n)) & " WHERE excluded.Modified > [" & table & "].Modified"
         rows.MoveFirst()
         Do While Not rows.EOF
             Dim values As New List(Of Object)
