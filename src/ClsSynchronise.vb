@@ -25,6 +25,7 @@ Imports BrisaLinCommon
 
         BrisaLinCommonclsGlobal_definst.AppPath = appPath
         BrisaLinCommonclsGlobal_definst.AppTitle = appTitle
+        If statusBar Is Nothing Then statusBar = BrisaLinCommonclsGlobal_definst.StatusBar
         BrisaLinCommonclsGlobal_definst.StatusBar = statusBar
         BrisaLinCommonclsGlobal_definst.ProgressBar = progressBar
         'Reset (in event of previous failed sync)
@@ -285,6 +286,7 @@ ErrFailed:
 
         BrisaLinCommonclsGlobal_definst.AppPath = appPath
         BrisaLinCommonclsGlobal_definst.AppTitle = appTitle
+        If statusBar Is Nothing Then statusBar = BrisaLinCommonclsGlobal_definst.StatusBar
         BrisaLinCommonclsGlobal_definst.StatusBar = statusBar
         BrisaLinCommonclsGlobal_definst.ProgressBar = progressBar
 
@@ -442,11 +444,13 @@ ErrFailed:
 
                                 Dim rs1 As ADODB.Recordset = objCmd.Execute(, New Object() {objRs1.Fields("ID")})
 
+                                lngRecordAffected = 0
                                 If Not rs1.EOF Then
                                     ' We've at least one record that match the parameters.
                                     lngRecordAffected = rs1.Fields(0).Value
                                 End If
 
+                                rs1.Close()
                                 rs1 = Nothing
                                 objCmd = Nothing
 
@@ -480,6 +484,7 @@ ErrFailed:
         End If
 
 Completion:
+        If rsInstanceCheck IsNot Nothing AndAlso rsInstanceCheck.State = ADODB.ObjectStateEnum.adStateOpen Then rsInstanceCheck.Close()
         'Get time for story and display in status bar next to the progress status
         '#####################################################################
         mlElapsedTime = Date.Now().TimeOfDay.TotalSeconds - Me.mlTimerStart

@@ -489,7 +489,9 @@ ErrFailed:
         ClsGlobal.RecordError(Err.Description & vbCrLf & "Source: clsSynchronise.SyncStaticTables", MsgBoxStyle.Critical)
         Cursor.Current = Windows.Forms.Cursors.Default
 
-
+        ' No transaction is open when the error came before BeginTrans or after CommitTrans.
+        On Error GoTo -1
+        On Error Resume Next
         BrisaLinCommonclsGlobal_definst.ADOGlobalConn.RollbackTrans()
         GoTo ErrExit
         Resume Next
@@ -809,6 +811,7 @@ ErrFailed:
 
         BrisaLinCommonclsGlobal_definst.AppPath = appPath
         BrisaLinCommonclsGlobal_definst.AppTitle = appTitle
+        If statusBar Is Nothing Then statusBar = BrisaLinCommonclsGlobal_definst.StatusBar
         BrisaLinCommonclsGlobal_definst.StatusBar = statusBar
         BrisaLinCommonclsGlobal_definst.ProgressBar = progressBar
 
@@ -933,6 +936,7 @@ ErrFailed:
 
         BrisaLinCommonclsGlobal_definst.AppPath = appPath
         BrisaLinCommonclsGlobal_definst.AppTitle = appTitle
+        If statusBar Is Nothing Then statusBar = BrisaLinCommonclsGlobal_definst.StatusBar
         BrisaLinCommonclsGlobal_definst.StatusBar = statusBar
         BrisaLinCommonclsGlobal_definst.ProgressBar = progressBar
 
@@ -1318,6 +1322,7 @@ ErrFailed:
 
         BrisaLinCommonclsGlobal_definst.AppPath = appPath
         BrisaLinCommonclsGlobal_definst.AppTitle = appTitle
+        If statusBar Is Nothing Then statusBar = BrisaLinCommonclsGlobal_definst.StatusBar
         BrisaLinCommonclsGlobal_definst.StatusBar = statusBar
         BrisaLinCommonclsGlobal_definst.ProgressBar = progressBar
 
@@ -1848,7 +1853,7 @@ ErrFailed:
         If strError > "" Then
             GoTo ErrFailed
         Else
-            If Not rsRemote Is Nothing And rsRemote.RecordCount > 0 Then
+            If Not rsRemote Is Nothing AndAlso rsRemote.RecordCount > 0 Then
                 mbDifferentVersionFromServer = True
                 With fM
                     .RsMessages = rsRemote
@@ -1915,6 +1920,7 @@ ErrFailed:
             mbStartupMode = True
             BrisaLinCommonclsGlobal_definst.AppPath = appPath
             BrisaLinCommonclsGlobal_definst.AppTitle = appTitle
+            If statusBar Is Nothing Then statusBar = BrisaLinCommonclsGlobal_definst.StatusBar
             BrisaLinCommonclsGlobal_definst.StatusBar = statusBar
             BrisaLinCommonclsGlobal_definst.ProgressBar = progressBar
 

@@ -187,7 +187,7 @@ Friend Class FrmSynchronise
         If Dir$(UpgradeSupport.BrisaLinCommonclsGlobal_definst.AppPath & "\Images\Connect.gif") = "" Then BrisaLinCommon.ClsGlobal.RecordError("File '" & UpgradeSupport.BrisaLinCommonclsGlobal_definst.AppPath & "\Images\Connect.gif' not found. Please locate and place in the BrisaLin Images Folder.", MsgBoxStyle.Information)
 
         'Set picture
-        Animation1.Image = System.Drawing.Image.FromFile(UpgradeSupport.BrisaLinCommonclsGlobal_definst.AppPath & "/Images/Connect.gif")
+        If Dir$(UpgradeSupport.BrisaLinCommonclsGlobal_definst.AppPath & "\Images\Connect.gif") <> "" Then Animation1.Image = System.Drawing.Image.FromFile(UpgradeSupport.BrisaLinCommonclsGlobal_definst.AppPath & "/Images/Connect.gif")
 
         Dim SaveCursor As System.Windows.Forms.Cursor = Me.Cursor 'Save Cursor icon
         'Set Labels

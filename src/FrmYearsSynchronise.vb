@@ -94,6 +94,8 @@ ExitHandler:
         Exit Sub
 ErrorHandler:
         Cursor = System.Windows.Forms.Cursors.Default
+        ' Not saved, so closing the dialog now cancels the synchronisation.
+        mbOKPressed = False
         ClsGlobal.RecordError(Err.Description, MsgBoxStyle.Critical)
         GoTo ExitHandler
         Resume Next
@@ -254,8 +256,8 @@ ErrorHandler:
 
         lngOldCursor = Cursor
 
-        ' Cmdcancel sets this flag itself before closing. After OK, mbOKPressed keeps the flag
-        ' unset.
+        ' Cmdcancel sets this flag itself before closing. After OK has saved, mbOKPressed keeps
+        ' the flag unset.
         If unloadMode = System.Windows.Forms.CloseReason.UserClosing And Not mbOKPressed Then
             BrisaLinCommonclsGlobal_definst.SynchroniseCancel = True
         End If

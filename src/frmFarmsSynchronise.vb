@@ -123,6 +123,7 @@ Friend Class FrmFarmsSynchronise
         ' Closing runs FormClosing, which saves the window settings and closes mADOrs.
         Me.Close()
 ErrLabel:
+        If mADOAccountGroupRecordset IsNot Nothing AndAlso mADOAccountGroupRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then mADOAccountGroupRecordset.Close()
         Cursor = oldCursor
         Exit Sub
 Err_Renamed:

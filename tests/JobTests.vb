@@ -28,6 +28,14 @@ Public Class JobTests
                 Assert.Equal("1|BrisaLin Account" & NL & "2|Discussion Group", h.Local("SELECT * FROM GroupType ORDER BY ID"))
                 Assert.Equal("United Kingdom|250|VAT|0.2|True|GBP", h.Local("SELECT * FROM LicenseSettings WHERE Locale = 'United Kingdom'"))
                 Assert.Equal("", h.Local("SELECT * FROM Farm"))
+
+                ' A static table the server lists and this client's list lacks fails after the
+                ' commit; the failure is reported where it happened and goes no further.
+                h.Local("UPDATE zsysSynchModifications SET TableName = 'RetiredTable' WHERE TableName = 'LicenseSettings'")
+                h.NextJob()
+                h.RunSync(staticOnly:=True)
+                Assert.True(h.Saw("clsSynchronise.SyncStaticTables"))
+                Assert.False(h.Saw("clsSynchronise.Syncronise"))
             End Sub)
     End Sub
 
@@ -50,6 +58,10 @@ Public Class JobTests
         Host.Run(
             Sub(h)
                 Assert.Equal(ClsGlobal.ESynchronise.COMPLETED, h.Retrieve())
+                ' Without a status bar the host's own is used.
+                h.NextJob()
+                Assert.Equal(ClsGlobal.ErResult.PASSWORDOK, h.Sync.CheckPassword(h.Connection, "demo", "demo", Host.AppPath, "BrisaLin"))
+                Assert.Equal(ClsGlobal.ESynchronise.COMPLETED, h.Sync.Synchronise(h.Connection, True, False, Host.AppPath, "BrisaLin"))
                 Assert.Equal("1|demo|Demo Farmer", h.Local("SELECT ID, Username, Fullname FROM User_"))
                 Assert.Equal("1|North Farm|1" & NL & "2|South Farm|0", h.Local("SELECT ID, Name, FreeAreaYearsUsed FROM Farm ORDER BY ID"))
                 Assert.Equal("3", h.Local("SELECT COUNT(*) FROM [Year]"))
