@@ -184,10 +184,12 @@ Friend Class FrmSynchronise
         On Error GoTo ErrTrap
 
         'If Connect.gif not there notify user
-        If Dir$(UpgradeSupport.BrisaLinCommonclsGlobal_definst.AppPath & "\Images\Connect.gif") = "" Then BrisaLinCommon.ClsGlobal.RecordError("File '" & UpgradeSupport.BrisaLinCommonclsGlobal_definst.AppPath & "\Images\Connect.gif' not found. Please locate and place in the BrisaLin Images Folder.", MsgBoxStyle.Information)
-
-        'Set picture
-        If Dir$(UpgradeSupport.BrisaLinCommonclsGlobal_definst.AppPath & "\Images\Connect.gif") <> "" Then Animation1.Image = System.Drawing.Image.FromFile(UpgradeSupport.BrisaLinCommonclsGlobal_definst.AppPath & "/Images/Connect.gif")
+        If Dir$(UpgradeSupport.BrisaLinCommonclsGlobal_definst.AppPath & "\Images\Connect.gif") = "" Then
+            BrisaLinCommon.ClsGlobal.RecordError("File '" & UpgradeSupport.BrisaLinCommonclsGlobal_definst.AppPath & "\Images\Connect.gif' not found. Please locate and place in the BrisaLin Images Folder.", MsgBoxStyle.Information)
+        Else
+            'Set picture
+            Animation1.Image = System.Drawing.Image.FromFile(UpgradeSupport.BrisaLinCommonclsGlobal_definst.AppPath & "/Images/Connect.gif")
+        End If
 
         Dim SaveCursor As System.Windows.Forms.Cursor = Me.Cursor 'Save Cursor icon
         'Set Labels
