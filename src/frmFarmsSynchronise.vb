@@ -33,8 +33,8 @@ Friend Class FrmFarmsSynchronise
 
         ' Login header rows have an empty ID column and are skipped.
         For i = 2 To VSFlexGrid1.Rows - 1 ' Rows 0 and 1 are for Headers
-            If VSFlexGrid1.get_TextMatrix(i, enumFarmsSync.colID).Length > 0 Then
-                VSFlexGrid1.set_TextMatrix(i, enumFarmsSync.colPurchase, bselect)
+            If VSFlexGrid1.TextMatrix(i, enumFarmsSync.colID).Length > 0 Then
+                VSFlexGrid1.TextMatrix(i, enumFarmsSync.colPurchase) = bselect
             End If
         Next i
     End Sub
@@ -61,14 +61,14 @@ Friend Class FrmFarmsSynchronise
             ' at EOF, so each grid row rewinds first.
             .MoveFirst()
             If Not .EOF Then
-                If VSFlexGrid1.get_TextMatrix(i, enumFarmsSync.colID).Length > 0 Then
+                If VSFlexGrid1.TextMatrix(i, enumFarmsSync.colID).Length > 0 Then
                     ' mADOrs is the Farm table opened for batch updates at the end of
                     ' Form_Initialize_Renamed. A farm ID with no Farm row ends at EOF and is
                     ' skipped without a message.
-                    .Find("ID=" & VSFlexGrid1.get_TextMatrix(i, enumFarmsSync.colID), 0, ADODB.SearchDirectionEnum.adSearchForward)   ' find the first single entry as identifed from the the farmssynchronise tree
+                    .Find("ID=" & VSFlexGrid1.TextMatrix(i, enumFarmsSync.colID), 0, ADODB.SearchDirectionEnum.adSearchForward)   ' find the first single entry as identifed from the the farmssynchronise tree
                         If Not .EOF Then
                             ' The grid holds the check state as the text "True" or "False".
-                            If VSFlexGrid1.get_TextMatrix(i, enumFarmsSync.colPurchase) = "True" Then
+                            If VSFlexGrid1.TextMatrix(i, enumFarmsSync.colPurchase) = "True" Then
                                 ' check that farm as confirmed that it has Accepted admittance to a BrisaLin group
                                 mADOAccountGroupRecordset.MoveFirst()   ' Find the farm, its group and the type of group (should be a BrisaLin Account Group)
                                 ' Scans every group row for each selected farm. A farm passes if
@@ -76,7 +76,7 @@ Friend Class FrmFarmsSynchronise
                                 ' Account" type. A null FarmID or flag makes the conversions below
                                 ' raise an error.
                                 While Not mADOAccountGroupRecordset.EOF
-                                    If CInt(mADOAccountGroupRecordset.Fields("FarmID").Value) = CInt(VSFlexGrid1.get_TextMatrix(i, enumFarmsSync.colID)) Then
+                                    If CInt(mADOAccountGroupRecordset.Fields("FarmID").Value) = CInt(VSFlexGrid1.TextMatrix(i, enumFarmsSync.colID)) Then
                                         ' set the group admittance flag
                                         If CBool(mADOAccountGroupRecordset.Fields("FarmOK").Value) And CBool(mADOAccountGroupRecordset.Fields("GroupOK").Value) And CStr(mADOAccountGroupRecordset.Fields("Description").Value) = "BrisaLin Account" Then
                                             ' Leaving the loop here keeps the recordset off EOF,
@@ -88,8 +88,8 @@ Friend Class FrmFarmsSynchronise
                                     mADOAccountGroupRecordset.MoveNext()
                                 End While
                                 If mADOAccountGroupRecordset.EOF Then ' reached the end of the Account group file but not the farm so the farm hasnt been accepted in to an appropriate account group
-                                    lUserMessage &= "    " & VSFlexGrid1.get_TextMatrix(i, enumFarmsSync.colFarmName) & Environment.NewLine
-                                    VSFlexGrid1.set_TextMatrix(i, enumFarmsSync.colPurchase, "False")
+                                    lUserMessage &= "    " & VSFlexGrid1.TextMatrix(i, enumFarmsSync.colFarmName) & Environment.NewLine
+                                    VSFlexGrid1.TextMatrix(i, enumFarmsSync.colPurchase) = "False"
                                     ' The farm is unticked in both the grid and the Farm row, so
                                     ' the saved choice matches what was shown.
                                     .Fields("Purchase").Value = "False"
@@ -176,8 +176,8 @@ Err_Renamed:
             .OutlineCol = enumFarmsSync.colLoginName
             ' colNumberOfCols is the column count, 4, not a column.
             .Cols = enumFarmsSync.colNumberOfCols
-            .set_ColHidden(enumFarmsSync.colID, True)
-            .set_ColDataType(enumFarmsSync.colPurchase, GetType(Boolean))
+            .ColHidden(enumFarmsSync.colID) = True
+            .ColDataType(enumFarmsSync.colPurchase) = GetType(Boolean)
             .AllowBigSelection = False
             .AllowSelection = True
             .ExtendLastCol = True
@@ -187,9 +187,9 @@ Err_Renamed:
 
 
             .Rows = 1 ' First row will always be a title row. Do it here after getting and setting formatting for this grid
-            .set_TextMatrix(0, 2, "Synchronise ?")
-            .set_TextMatrix(0, 3, "Farm")
-            .set_TextMatrix(0, 1, "Login Name")
+            .TextMatrix(0, 2) = "Synchronise ?"
+            .TextMatrix(0, 3) = "Farm"
+            .TextMatrix(0, 1) = "Login Name"
 
             If mADOrs Is Nothing Then
                 mADOrs = New ADODB.Recordset
@@ -209,10 +209,10 @@ Err_Renamed:
                 ' SelectAll and CmdOk_Click.
                 .AddItem(vbTab & lLoginName)
                 ' Expand the leaves
-                .set_IsSubtotal(.Rows - 1, True)
+                .IsSubtotal(.Rows - 1) = True
                 .SubtotalPosition = C1.Win.C1FlexGrid.SubtotalPositionEnum.AboveData
-                .set_RowOutlineLevel(.Rows - 1, 1)
-                .set_Cell(C1.Win.C1FlexGrid.Classic.CellPropertySettings.flexcpFontBold, .Rows - 1, 1, True)
+                .RowOutlineLevel(.Rows - 1) = 1
+                .Cell(C1.Win.C1FlexGrid.Classic.CellPropertySettings.flexcpFontBold, .Rows - 1, 1) = True
                 If Not mADOrs.EOF Then
                     ' Only consecutive records with the same login name are grouped. A login that
                     ' appears again later gets a second header row.
@@ -318,7 +318,7 @@ Err_Renamed:
         Dim oldCursor As System.Windows.Forms.Cursor = Cursor
 
         ' Column 0 is colID, and Val of an empty header cell gives 0.
-        mId = CInt(Val(VSFlexGrid1.get_TextMatrix(VSFlexGrid1.Row, 0)))
+        mId = CInt(Val(VSFlexGrid1.TextMatrix(VSFlexGrid1.Row, 0)))
 
 
 ErrLabel:
