@@ -7,8 +7,7 @@ Friend Class FrmYearsSynchronise
 	Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Values are grid column indexes. Load adds each row as tab-separated text in this order, and
-    ''' SelectAll and CmdOk_Click use columns 0 and 2 by number.
+    ''' Values are grid column indexes. Load adds each row as tab-separated text in this order.
     ''' </summary>
     Private Enum enumYearsSync
 		colID = 0
@@ -66,9 +65,9 @@ Friend Class FrmYearsSynchronise
                 .MoveFirst()
                 If Not .EOF Then
                     ' If the row has an ID
-                    If CStr(VSFlexGrid1.Cell(C1.Win.C1FlexGrid.Classic.CellPropertySettings.flexcpText, lngRow, 0)) > "" Then
+                    If CStr(VSFlexGrid1.Cell(C1.Win.C1FlexGrid.Classic.CellPropertySettings.flexcpText, lngRow, enumYearsSync.colID)) > "" Then
                         ' Find the corresponding year
-                        .Find("ID=" & CStr(VSFlexGrid1.Cell(C1.Win.C1FlexGrid.Classic.CellPropertySettings.flexcpText, lngRow, 0)), 0, SearchDirectionEnum.adSearchForward)
+                        .Find("ID=" & CStr(VSFlexGrid1.Cell(C1.Win.C1FlexGrid.Classic.CellPropertySettings.flexcpText, lngRow, enumYearsSync.colID)), 0, SearchDirectionEnum.adSearchForward)
                         ' Find leaves the recordset at EOF when no year has this ID, so that row
                         ' is not saved.
                         If Not .EOF Then
@@ -106,15 +105,14 @@ ErrorHandler:
     End Sub
 
     ''' <summary>
-    ''' Only rows with an ID, the years, are ticked, so farm heading rows stay blank. Column 2 is
-    ''' colCalculate.
+    ''' Only rows with an ID, the years, are ticked, so farm heading rows stay blank.
     ''' </summary>
     Public Sub SelectAll(Optional ByRef bselect As Boolean = True)
 
         Dim lngRow As Integer
         For lngRow = 2 To VSFlexGrid1.Rows - 1
-            If VSFlexGrid1.TextMatrix(lngRow, 0).Length > 0 Then
-                VSFlexGrid1.TextMatrix(lngRow, 2) = bselect
+            If VSFlexGrid1.TextMatrix(lngRow, enumYearsSync.colID).Length > 0 Then
+                VSFlexGrid1.TextMatrix(lngRow, enumYearsSync.colCalculate) = bselect
             End If
         Next lngRow
 
@@ -212,7 +210,7 @@ ErrorHandler:
                 .IsSubtotal(.Rows - 1) = True
                 .SubtotalPosition = C1.Win.C1FlexGrid.SubtotalPositionEnum.AboveData
                 .RowOutlineLevel(.Rows - 1) = 1
-                .Cell(C1.Win.C1FlexGrid.Classic.CellPropertySettings.flexcpFontBold, .Rows - 1, 1) = True
+                .Cell(C1.Win.C1FlexGrid.Classic.CellPropertySettings.flexcpFontBold, .Rows - 1, enumYearsSync.colFarmName) = True
 
                 If Not mADOrs.EOF Then
                     Do While strFarmName = CStr(mADOrs.Fields("FarmName").Value)
@@ -227,7 +225,7 @@ ErrorHandler:
             Loop
 
             .Outline(-1)
-            .AutoSizeCols(1, .Cols - 1, 20)
+            .AutoSizeCols(enumYearsSync.colFarmName, .Cols - 1, 20)
 
             .Row = 2
 

@@ -12,8 +12,7 @@ Friend Class FrmFarmsSynchronise
 	Private mADOrs As ADODB.Recordset
 	Private isInitializingComponent As Boolean
 	''' <summary>
-	''' Column order must match the tab-separated fields in AddItem and the literal header indices 1
-	''' to 3.
+	''' Column order must match the tab-separated fields in AddItem.
 	''' </summary>
 	Private Enum enumFarmsSync
 		colID
@@ -187,9 +186,9 @@ Err_Renamed:
 
 
             .Rows = 1 ' First row will always be a title row. Do it here after getting and setting formatting for this grid
-            .TextMatrix(0, 2) = "Synchronise ?"
-            .TextMatrix(0, 3) = "Farm"
-            .TextMatrix(0, 1) = "Login Name"
+            .TextMatrix(0, enumFarmsSync.colPurchase) = "Synchronise ?"
+            .TextMatrix(0, enumFarmsSync.colFarmName) = "Farm"
+            .TextMatrix(0, enumFarmsSync.colLoginName) = "Login Name"
 
             If mADOrs Is Nothing Then
                 mADOrs = New ADODB.Recordset
@@ -212,7 +211,7 @@ Err_Renamed:
                 .IsSubtotal(.Rows - 1) = True
                 .SubtotalPosition = C1.Win.C1FlexGrid.SubtotalPositionEnum.AboveData
                 .RowOutlineLevel(.Rows - 1) = 1
-                .Cell(C1.Win.C1FlexGrid.Classic.CellPropertySettings.flexcpFontBold, .Rows - 1, 1) = True
+                .Cell(C1.Win.C1FlexGrid.Classic.CellPropertySettings.flexcpFontBold, .Rows - 1, enumFarmsSync.colLoginName) = True
                 If Not mADOrs.EOF Then
                     ' Only consecutive records with the same login name are grouped. A login that
                     ' appears again later gets a second header row.
@@ -317,8 +316,8 @@ Err_Renamed:
         On Error GoTo Err_Renamed
         Dim oldCursor As System.Windows.Forms.Cursor = Cursor
 
-        ' Column 0 is colID, and Val of an empty header cell gives 0.
-        mId = CInt(Val(VSFlexGrid1.TextMatrix(VSFlexGrid1.Row, 0)))
+        ' Val of an empty header cell gives 0.
+        mId = CInt(Val(VSFlexGrid1.TextMatrix(VSFlexGrid1.Row, enumFarmsSync.colID)))
 
 
 ErrLabel:
