@@ -78,7 +78,7 @@ Imports BrisaLinCommon
                     ' 1) Append [DFLDID] field onto [DynamicFieldYear] with value = 0
                     ' 2) Use yDFLD SQL to update [DynamicFieldYear] table
                     '################################################################################################################################################################################
-                    cnPrivate.Execute("qryAppendLicenseDynamicFieldYear", , 4)
+                    cnPrivate.Execute("qryAppendLicenseDynamicFieldYear", , ADODB.CommandTypeEnum.adCmdStoredProc)
                 End If
                 cnPrivate = Nothing
             End If
@@ -324,7 +324,7 @@ ErrFailed:
                         'machine's ID and start of new user table.
                         strSql = "SELECT DISTINCT UserServerID AS ServerID, UserID, Username, Fullname FROM FarmsSelectedToPurchase"
                         rsInstanceCheck = New ADODB.Recordset
-                        rsInstanceCheck.Open(strSql, BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic, 1)
+                        rsInstanceCheck.Open(strSql, BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic, ADODB.CommandTypeEnum.adCmdText)
 
                         If Not rsInstanceCheck.EOF Then
                             Do While Not rsInstanceCheck.EOF
@@ -431,7 +431,7 @@ ErrFailed:
                             strSql = "SELECT * FROM FARM"
 
                             objRs1 = New ADODB.Recordset()
-                            objRs1.Open(strSql, BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic, 1)
+                            objRs1.Open(strSql, BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic, ADODB.CommandTypeEnum.adCmdText)
 
                             While Not objRs1.EOF
 

@@ -84,7 +84,7 @@ Partial Public Class ClsSynchronise
 
 
                 cnn.Execute("UPDATE DYNAMICFIELDYEAR as D INNER join [year] as Y ON D.YEARID = Y.ID" & _
-                            " SET D.[VALUE] = ''  WHERE D.DYNAMICFIELDID= 11352" & _
+                            " SET D.[VALUE] = ''  WHERE D.DYNAMICFIELDID= " & DFLDID_LicenseType & _
                             " AND Y.FarmID = " & iFarmId & " AND D.[VALUE] > ''")
 
                 cnn.Execute("UPDATE DYNAMICFIELDYEAR as D INNER join [year] as Y ON D.YEARID = Y.ID" & _
@@ -372,7 +372,7 @@ ErrFailed:
 
         With rsLocalModifiedTable
             .CursorLocation = ADODB.CursorLocationEnum.adUseClient
-            .Open("SELECT * FROM zsysSynchModifications WHERE IsStatic = True ", BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic, 1)
+            .Open("SELECT * FROM zsysSynchModifications WHERE IsStatic = True ", BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic, ADODB.CommandTypeEnum.adCmdText)
 
         End With
 
@@ -518,7 +518,7 @@ ErrFailed:
         rsLocalData = New ADODB.Recordset
         With rsLocalData
             .CursorLocation = ADODB.CursorLocationEnum.adUseClient
-            .Open("Select * from " & strTableName, BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic, 1)
+            .Open("Select * from " & strTableName, BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic, ADODB.CommandTypeEnum.adCmdText)
 
         End With
 
@@ -593,7 +593,7 @@ ErrFailed:
         With rsMod
             .CursorLocation = ADOR.CursorLocationEnum.adUseClient
             sTemp = "SELECT * FROM zsysSynchModifications WHERE IsStatic = False ORDER BY [Order], TableName"
-            .Open(sTemp, BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockBatchOptimistic, 1)
+            .Open(sTemp, BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockBatchOptimistic, ADOR.CommandTypeEnum.adCmdText)
             .ActiveConnection = Nothing
         End With
         rsModTemp = New ADOR.Recordset
@@ -1115,7 +1115,7 @@ ErrFailed:
         BrisaLinCommonclsGlobal_definst.ADOGlobalConn.BeginTrans()
 
         rsRemote.CursorLocation = ADOR.CursorLocationEnum.adUseClient
-        rsRemote.Open("Select * From FarmsSelectedToPurchase", BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADOR.CursorTypeEnum.adOpenDynamic, ADOR.LockTypeEnum.adLockBatchOptimistic, 1)
+        rsRemote.Open("Select * From FarmsSelectedToPurchase", BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADOR.CursorTypeEnum.adOpenDynamic, ADOR.LockTypeEnum.adLockBatchOptimistic, ADOR.CommandTypeEnum.adCmdText)
 
         rsRemote.ActiveConnection = Nothing
 
@@ -1138,7 +1138,7 @@ ErrFailed:
             BrisaLinCommonclsGlobal_definst.ADOGlobalConn.CommitTrans()
 
 
-            rsTemp.Open("qryCountIsFreeAreasByFarm", BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockUnspecified, 2)
+            rsTemp.Open("qryCountIsFreeAreasByFarm", BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockUnspecified, ADODB.CommandTypeEnum.adCmdTable)
 
 
             With BrisaLinCommonclsGlobal_definst.ADOGlobalConn
@@ -1203,7 +1203,7 @@ ErrFailed:
                     If rsRemote.State <> ADOR.ObjectStateEnum.adStateClosed Then
                         rsRemote.Close()
                     End If
-                    rsRemote.Open("Select * From FarmsSelectedToPurchase", BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADOR.CursorTypeEnum.adOpenKeyset, ADOR.LockTypeEnum.adLockBatchOptimistic, 1)
+                    rsRemote.Open("Select * From FarmsSelectedToPurchase", BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADOR.CursorTypeEnum.adOpenKeyset, ADOR.LockTypeEnum.adLockBatchOptimistic, ADOR.CommandTypeEnum.adCmdText)
                 Else
                     rsRemote.Requery()
                 End If
@@ -1424,7 +1424,7 @@ ErrFailed:
             .ActiveConnection = cnn
             With rsServerData.Fields
                 For i = 1 To lngFieldCount
-                    If .Item(i).Type = 135 Then
+                    If .Item(i).Type = ADODB.DataTypeEnum.adDBTimeStamp Then
                         cmd.Parameters.Append(cmd.CreateParameter(.Item(i).Name, ADODB.DataTypeEnum.adDate, ADODB.ParameterDirectionEnum.adParamInput, .Item(i).DefinedSize))
                     Else
                         cmd.Parameters.Append(cmd.CreateParameter(.Item(i).Name, .Item(i).Type, ADODB.ParameterDirectionEnum.adParamInput, .Item(i).DefinedSize))
