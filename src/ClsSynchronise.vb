@@ -270,7 +270,7 @@ ErrFailed:
 
         On Error GoTo ErrFailed
         Dim rsInstanceCheck As ADODB.Recordset
-        Dim objRs1 As ADODB.Recordset
+        Dim objRsFarm As ADODB.Recordset
         Dim strError As String = ""
         Dim strSql As String = ""
 
@@ -430,10 +430,10 @@ ErrFailed:
 
                             strSql = "SELECT * FROM FARM"
 
-                            objRs1 = New ADODB.Recordset()
-                            objRs1.Open(strSql, BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic, ADODB.CommandTypeEnum.adCmdText)
+                            objRsFarm = New ADODB.Recordset()
+                            objRsFarm.Open(strSql, BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockBatchOptimistic, ADODB.CommandTypeEnum.adCmdText)
 
-                            While Not objRs1.EOF
+                            While Not objRsFarm.EOF
 
                                 Dim objCmd As New ADODB.Command()
 
@@ -442,36 +442,36 @@ ErrFailed:
                                 objCmd.CommandText = "YearsFreeAreaYears"
                                 objCmd.CommandType = ADODB.CommandTypeEnum.adCmdStoredProc
 
-                                Dim rs1 As ADODB.Recordset = objCmd.Execute(, New Object() {objRs1.Fields("ID")})
+                                Dim rsFreeAreaYears As ADODB.Recordset = objCmd.Execute(, New Object() {objRsFarm.Fields("ID")})
 
                                 lngRecordAffected = 0
-                                If Not rs1.EOF Then
+                                If Not rsFreeAreaYears.EOF Then
                                     ' We've at least one record that match the parameters.
-                                    lngRecordAffected = rs1.Fields(0).Value
+                                    lngRecordAffected = rsFreeAreaYears.Fields(0).Value
                                 End If
 
-                                rs1.Close()
-                                rs1 = Nothing
+                                rsFreeAreaYears.Close()
+                                rsFreeAreaYears = Nothing
                                 objCmd = Nothing
 
 
-                                Dim objCmd1 As New ADODB.Command()
-                                objCmd1.ActiveConnection = BrisaLinCommonclsGlobal_definst.ADOGlobalConn
+                                Dim objCmdFreeAreaUsed As New ADODB.Command()
+                                objCmdFreeAreaUsed.ActiveConnection = BrisaLinCommonclsGlobal_definst.ADOGlobalConn
 
-                                objCmd1.CommandText = "EXECUTE FarmFreeAreaUsed_Update"
-                                objCmd1.CommandType = ADODB.CommandTypeEnum.adCmdText
+                                objCmdFreeAreaUsed.CommandText = "EXECUTE FarmFreeAreaUsed_Update"
+                                objCmdFreeAreaUsed.CommandType = ADODB.CommandTypeEnum.adCmdText
 
-                                objCmd1.Execute(, New Object() {objRs1.Fields("ID"), lngRecordAffected}) ' Empty and excess parms do not crash ADO.
+                                objCmdFreeAreaUsed.Execute(, New Object() {objRsFarm.Fields("ID"), lngRecordAffected}) ' Empty and excess parms do not crash ADO.
 
-                                objCmd1 = Nothing
+                                objCmdFreeAreaUsed = Nothing
 
-                                objRs1.MoveNext()
+                                objRsFarm.MoveNext()
 
 
                             End While
 
-                            objRs1.UpdateBatch()
-                            objRs1.Close()
+                            objRsFarm.UpdateBatch()
+                            objRsFarm.Close()
 
                             ''''#######################################################################################################################################################################################################################
                             ''' End of Operations aimed at freeing up FreeArea's lost in the purchase process !

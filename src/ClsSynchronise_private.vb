@@ -583,7 +583,6 @@ ErrFailed:
         Dim sbDuplicateErrors As New StringBuilder
         Dim i As Integer
         Dim sErrorTables As String = ""
-        Dim sTemp As String
 
 
         On Error GoTo ErrFailed
@@ -592,8 +591,7 @@ ErrFailed:
         rsMod = New ADOR.Recordset
         With rsMod
             .CursorLocation = ADOR.CursorLocationEnum.adUseClient
-            sTemp = "SELECT * FROM zsysSynchModifications WHERE IsStatic = False ORDER BY [Order], TableName"
-            .Open(sTemp, BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockBatchOptimistic, ADOR.CommandTypeEnum.adCmdText)
+            .Open("SELECT * FROM zsysSynchModifications WHERE IsStatic = False ORDER BY [Order], TableName", BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockBatchOptimistic, ADOR.CommandTypeEnum.adCmdText)
             .ActiveConnection = Nothing
         End With
         rsModTemp = New ADOR.Recordset
@@ -621,8 +619,7 @@ ErrFailed:
                 If rsModTemp Is Nothing Then rsModTemp = New ADOR.Recordset()
                 With rsModTemp
                     .CursorLocation = ADOR.CursorLocationEnum.adUseClient
-                    sTemp = strTable & "Mods"
-                    .Open(sTemp, BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockBatchOptimistic, ADOR.CommandTypeEnum.adCmdStoredProc)
+                    .Open(strTable & "Mods", BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADOR.CursorTypeEnum.adOpenStatic, ADOR.LockTypeEnum.adLockBatchOptimistic, ADOR.CommandTypeEnum.adCmdStoredProc)
                     .ActiveConnection = Nothing
                 End With
             End If
@@ -815,7 +812,7 @@ ErrFailed:
         BrisaLinCommonclsGlobal_definst.StatusBar = statusBar
         BrisaLinCommonclsGlobal_definst.ProgressBar = progressBar
 
-        Dim str As String
+        Dim strMsg As String
         Dim strUserName As String = BrisaLinCommonclsGlobal_definst.Settings.UserID
         strPassword = BrisaLinCommonclsGlobal_definst.Settings.Password
         strPort = BrisaLinCommonclsGlobal_definst.Settings.Port
@@ -848,11 +845,11 @@ ErrFailed:
         'Check unique machine id
         If Not checkInstanceID() Then
             'New install - or problem with the register
-            str = "It appears that this is your first attempt at Synchronising." & vbCr & vbCr & _
+            strMsg = "It appears that this is your first attempt at Synchronising." & vbCr & vbCr & _
                      "BrisaLin must first retrieve a unique ID for this machine." & vbCr & vbCr & _
                      "Continue ?"
 
-            If MessageBox.Show(str, Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
+            If MessageBox.Show(strMsg, Application.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
                 CheckPassword = ClsGlobal.ErResult.FAILED
                 GoTo ErrExit
 
@@ -1277,16 +1274,15 @@ ErrFailed:
     End Function
     Friend Function DoingAnotherSync(ByVal intUserId As Integer) As Integer
         Dim rsRemote As ADOR.Recordset
-        Dim strError As String
+        Dim strSql As String
 
         On Error GoTo ErrFailed
 
         DoingAnotherSync = 0
-        strError = ""
 
-        strError = "SELECT ServerID FROM HoldingUser_ WHERE ServerID=" & intUserId & " AND "
-        strError = strError & "InstanceID<>'" & InstanceId & "'"
-        rsRemote = moBusObj.ConnectedRS(msRemoteConnection, Me.msEncryptedServerKey, strError, "")
+        strSql = "SELECT ServerID FROM HoldingUser_ WHERE ServerID=" & intUserId & " AND "
+        strSql = strSql & "InstanceID<>'" & InstanceId & "'"
+        rsRemote = moBusObj.ConnectedRS(msRemoteConnection, Me.msEncryptedServerKey, strSql, "")
 
 
         If rsRemote Is Nothing Then
@@ -1779,7 +1775,7 @@ ErrFailed:
         On Error GoTo ErrFailed
         Dim rsTemp As ADOR.Recordset
         Dim strMsg As String
-        Dim strErr2 As String
+        Dim strSql As String
 
         With cnn
             iFarmID = rsFencePost.Fields("MyFarm.ID").Value
@@ -1811,8 +1807,8 @@ ErrFailed:
                         MessageBox.Show(strMsg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                         .RollbackTrans()
                         .Execute("UPDATE [Farm] SET [Purchase] = 0 WHERE ID = " & Str(iFarmID))
-                        strErr2 = "UPDATE [Year] SET [Calculate] = 0 WHERE FarmID=" & Str(iFarmID)
-                        .Execute(strErr2)
+                        strSql = "UPDATE [Year] SET [Calculate] = 0 WHERE FarmID=" & Str(iFarmID)
+                        .Execute(strSql)
                         GoTo ErrExit
 
 
