@@ -104,10 +104,10 @@ Err_CboLocale_Click:
 
     Private Sub frmLicense_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim orsLicense As ADODB.Recordset
-        Dim strPrevious_Cursor As System.Windows.Forms.Cursor
+        Dim oldCursor As System.Windows.Forms.Cursor
 
         On Error GoTo Err_Handler
-        strPrevious_Cursor = Me.Cursor
+        oldCursor = Me.Cursor
 
         BrisaLinCommon.ClsSettings.LoadFormSettings(My.Application.Info.Title, Me, 5505, 2640, 4500, 4965)
 
@@ -120,7 +120,7 @@ Err_CboLocale_Click:
         orsLicense.Close()
 
 Err_ExitProc:
-        Me.Cursor = strPrevious_Cursor
+        Me.Cursor = oldCursor
         Exit Sub
 Err_Handler:
         Me.Cursor = System.Windows.Forms.Cursors.Default

@@ -46,11 +46,11 @@ Friend Class FrmYearsSynchronise
 
     Private Sub CmdOk_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CmdOk.Click
         Dim lngRow As Integer
-        Dim lngOldCursor As System.Windows.Forms.Cursor
+        Dim oldCursor As System.Windows.Forms.Cursor
 
         On Error GoTo ErrorHandler
 
-        lngOldCursor = Cursor
+        oldCursor = Cursor
         ' Set before saving because Me.Close below raises FormClosing with UserClosing, which
         ' would otherwise mark the synchronisation cancelled.
         mbOKPressed = True
@@ -89,7 +89,7 @@ Friend Class FrmYearsSynchronise
         Me.Close()
 
 ExitHandler:
-        Cursor = lngOldCursor
+        Cursor = oldCursor
         Exit Sub
 ErrorHandler:
         Cursor = System.Windows.Forms.Cursors.Default
@@ -124,11 +124,11 @@ ErrorHandler:
 	End Sub
 	
 	Private Sub Form_Initialize_Renamed()
-		Dim lngOldCursor As System.Windows.Forms.Cursor
+		Dim oldCursor As System.Windows.Forms.Cursor
 
         On Error GoTo ErrorHandler
 
-		lngOldCursor = Cursor
+		oldCursor = Cursor
 		
         mGrid = New ClsGrid
 		mGrid.Grid = VSFlexGrid1
@@ -165,7 +165,7 @@ ErrorHandler:
 		End With
 
 ExitHandler:
-        Cursor = lngOldCursor
+        Cursor = oldCursor
         Exit Sub
 ErrorHandler:
         Cursor = System.Windows.Forms.Cursors.Default
@@ -175,12 +175,12 @@ ErrorHandler:
     End Sub
 
     Private Sub FrmYearsSynchronise_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-		Dim lngOldCursor As System.Windows.Forms.Cursor
+		Dim oldCursor As System.Windows.Forms.Cursor
         Dim strFarmName As String
 
         On Error GoTo ErrorHandler
 
-        lngOldCursor = Cursor
+        oldCursor = Cursor
 
         If MblnNormalMode Then
             Me.Text = "Synchronise - Select Years"
@@ -236,7 +236,7 @@ ErrorHandler:
         mADOrs.Close()
         mADOrs.Open("[Year]", BrisaLinCommonclsGlobal_definst.ADOGlobalConn, CursorTypeEnum.adOpenKeyset, LockTypeEnum.adLockBatchOptimistic, CommandTypeEnum.adCmdTable)
 ExitHandler:
-        Cursor = lngOldCursor
+        Cursor = oldCursor
         Exit Sub
 ErrorHandler:
         Cursor = System.Windows.Forms.Cursors.Default
@@ -247,12 +247,12 @@ ErrorHandler:
 	
     Private Sub frmYearsSynchronise_FormClosing(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Dim Cancel As Integer = IIf(eventArgs.Cancel, 1, 0)
-        Dim lngOldCursor As System.Windows.Forms.Cursor
+        Dim oldCursor As System.Windows.Forms.Cursor
         Dim unloadMode As System.Windows.Forms.CloseReason = eventArgs.CloseReason
 
         On Error GoTo ErrorHandler
 
-        lngOldCursor = Cursor
+        oldCursor = Cursor
 
         ' Cmdcancel sets this flag itself before closing. After OK has saved, mbOKPressed keeps
         ' the flag unset.
@@ -270,7 +270,7 @@ ErrorHandler:
 ExitHandler:
         ' This also runs after an error, so the recordset reference is always released here.
         mADOrs = Nothing
-        Cursor = lngOldCursor
+        Cursor = oldCursor
         Exit Sub
 ErrorHandler:
         Cursor = System.Windows.Forms.Cursors.Default
@@ -291,16 +291,16 @@ ErrorHandler:
 	
     Private Sub VSFlexGrid1_AfterSort(ByVal eventSender As System.Object, ByVal eventArgs As C1.Win.C1FlexGrid.SortColEventArgs) Handles VSFlexGrid1.AfterSort
 
-		Dim lngOldCursor As System.Windows.Forms.Cursor
+		Dim oldCursor As System.Windows.Forms.Cursor
 		
 		On Error GoTo ErrorHandler
 		
-		lngOldCursor = Cursor
+		oldCursor = Cursor
 		
 		mGrid.ChooseRow(mId)
 		
 ExitHandler:
-		Cursor = lngOldCursor
+		Cursor = oldCursor
         Exit Sub
 ErrorHandler:
         Cursor = System.Windows.Forms.Cursors.Default
@@ -314,16 +314,16 @@ ErrorHandler:
 	''' </summary>
 	Private Sub VSFlexGrid1_AfterUserResize(ByVal eventSender As System.Object, ByVal eventArgs As C1.Win.C1FlexGrid.RowColEventArgs) Handles VSFlexGrid1.AfterResizeColumn, VSFlexGrid1.AfterResizeRow
 
-		Dim lngOldCursor As System.Windows.Forms.Cursor
+		Dim oldCursor As System.Windows.Forms.Cursor
 		
 		On Error GoTo ErrorHandler
 		
-		lngOldCursor = Cursor
+		oldCursor = Cursor
 		
         ClsGlobal.SaveGrid(VSFlexGrid1, "", ClsGlobal.GetAppDataPath() & "Grids\Grid_YearsSyncronise.xml")
 
 ExitHandler:
-        Cursor = lngOldCursor
+        Cursor = oldCursor
         Exit Sub
 ErrorHandler:
         Cursor = System.Windows.Forms.Cursors.Default

@@ -42,15 +42,15 @@ Friend Class FrmFarmsSynchronise
         ' Any error jumps past Me.Close and the cancel flag, so the dialog stays open. Farm rows
         ' already written by UpdateBatch stay written.
         On Error GoTo Err_Renamed
-        Dim mADOAccountGroupRecordset As ADODB.Recordset
+        Dim lADOAccountGroupRecordset As ADODB.Recordset
         Dim lUserMessage As String = ""
 
         Dim oldCursor As System.Windows.Forms.Cursor = Me.Cursor
-        mADOAccountGroupRecordset = New ADODB.Recordset
+        lADOAccountGroupRecordset = New ADODB.Recordset
         Dim lSQL As String = "SELECT FarmGroup.ID, FarmGroup.FarmID, FarmGroup.GroupID, FarmGroup.FarmOK, FarmGroup.GroupOK, GroupType.Description " & _
         "FROM GroupType INNER JOIN (Group_ INNER JOIN FarmGroup ON Group_.ID = FarmGroup.GroupID) ON " & _
         "GroupType.ID = Group_.GroupTypeID;"
-        mADOAccountGroupRecordset.Open(lSQL, UpgradeSupport.BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+        lADOAccountGroupRecordset.Open(lSQL, UpgradeSupport.BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
 
         Dim i As Integer
 
@@ -69,24 +69,24 @@ Friend Class FrmFarmsSynchronise
                             ' The grid holds the check state as the text "True" or "False".
                             If VSFlexGrid1.TextMatrix(i, enumFarmsSync.colPurchase) = "True" Then
                                 ' check that farm as confirmed that it has Accepted admittance to a BrisaLin group
-                                mADOAccountGroupRecordset.MoveFirst()   ' Find the farm, its group and the type of group (should be a BrisaLin Account Group)
+                                lADOAccountGroupRecordset.MoveFirst()   ' Find the farm, its group and the type of group (should be a BrisaLin Account Group)
                                 ' Scans every group row for each selected farm. A farm passes if
                                 ' any one of its rows has both flags set and the "BrisaLin
                                 ' Account" type. A null FarmID or flag makes the conversions below
                                 ' raise an error.
-                                While Not mADOAccountGroupRecordset.EOF
-                                    If CInt(mADOAccountGroupRecordset.Fields("FarmID").Value) = CInt(VSFlexGrid1.TextMatrix(i, enumFarmsSync.colID)) Then
+                                While Not lADOAccountGroupRecordset.EOF
+                                    If CInt(lADOAccountGroupRecordset.Fields("FarmID").Value) = CInt(VSFlexGrid1.TextMatrix(i, enumFarmsSync.colID)) Then
                                         ' set the group admittance flag
-                                        If CBool(mADOAccountGroupRecordset.Fields("FarmOK").Value) And CBool(mADOAccountGroupRecordset.Fields("GroupOK").Value) And CStr(mADOAccountGroupRecordset.Fields("Description").Value) = "BrisaLin Account" Then
+                                        If CBool(lADOAccountGroupRecordset.Fields("FarmOK").Value) And CBool(lADOAccountGroupRecordset.Fields("GroupOK").Value) And CStr(lADOAccountGroupRecordset.Fields("Description").Value) = "BrisaLin Account" Then
                                             ' Leaving the loop here keeps the recordset off EOF,
                                             ' which is how the test below tells a match from no
                                             ' match.
                                             Exit While
                                         End If
                                     End If
-                                    mADOAccountGroupRecordset.MoveNext()
+                                    lADOAccountGroupRecordset.MoveNext()
                                 End While
-                                If mADOAccountGroupRecordset.EOF Then ' reached the end of the Account group file but not the farm so the farm hasnt been accepted in to an appropriate account group
+                                If lADOAccountGroupRecordset.EOF Then ' reached the end of the Account group file but not the farm so the farm hasnt been accepted in to an appropriate account group
                                     lUserMessage &= "    " & VSFlexGrid1.TextMatrix(i, enumFarmsSync.colFarmName) & Environment.NewLine
                                     VSFlexGrid1.TextMatrix(i, enumFarmsSync.colPurchase) = "False"
                                     ' The farm is unticked in both the grid and the Farm row, so
@@ -122,7 +122,7 @@ Friend Class FrmFarmsSynchronise
         ' Closing runs FormClosing, which saves the window settings and closes mADOrs.
         Me.Close()
 ErrLabel:
-        If mADOAccountGroupRecordset IsNot Nothing AndAlso mADOAccountGroupRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then mADOAccountGroupRecordset.Close()
+        If lADOAccountGroupRecordset IsNot Nothing AndAlso lADOAccountGroupRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then lADOAccountGroupRecordset.Close()
         Cursor = oldCursor
         Exit Sub
 Err_Renamed:
@@ -152,7 +152,7 @@ Err_Renamed:
         On Error GoTo Err_Renamed
         Dim oldCursor As System.Windows.Forms.Cursor
         Dim lLoginName As String
-        Dim mADOSQL As String
+        Dim lSQL As String
 
         oldCursor = Me.Cursor
 
@@ -162,8 +162,8 @@ Err_Renamed:
 
         BrisaLinCommon.ClsSettings.LoadFormSettings(My.Application.Info.Title, Me, 0, 0, 8000, 5000)
 
-        mADOSQL = "Select * From FarmsAvailableForSynch"
-        mADOrs.Open(mADOSQL, UpgradeSupport.BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+        lSQL = "Select * From FarmsAvailableForSynch"
+        mADOrs.Open(lSQL, UpgradeSupport.BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
 
         ' Loaded before the column setup below, so the settings that follow override the saved
         ' file.
@@ -196,7 +196,7 @@ Err_Renamed:
                 ' Reopening returns the cursor to the first record before the grid is filled.
                 If mADOrs.State = ADODB.ObjectStateEnum.adStateOpen Then
                     mADOrs.Close()
-                    mADOrs.Open(mADOSQL, UpgradeSupport.BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+                    mADOrs.Open(lSQL, UpgradeSupport.BrisaLinCommonclsGlobal_definst.ADOGlobalConn, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
                 End If
 
             End If
