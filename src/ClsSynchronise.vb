@@ -104,7 +104,7 @@ Imports BrisaLinCommon
         msServerID = "http://" & BrisaLinCommonclsGlobal_definst.Settings.Server & strPort
 
         msRemoteConnection = "uid=" & strUserName & ";pwd=" & strPassword
-        msTestServerAuthentic = Date.Parse(Date.Now()).ToString("T") & BrisaLinCommonclsGlobal_definst.AppTitle & computerName()
+        msTestServerAuthentic = Date.Now().ToString("T") & BrisaLinCommonclsGlobal_definst.AppTitle & computerName()
         msClientKey = "Client Challenge from BrisaLin" & Date.Now().ToString("MMM-yy")
         msGeneralKey = "BrisaLin"
 

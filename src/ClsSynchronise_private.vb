@@ -317,9 +317,6 @@ ErrFailed:
         Dim rsServerModified As ADOR.Recordset
         Dim strError As String = ""
 
-        rsServerModified = New ADOR.Recordset
-        rsServerData = New ADOR.Recordset
-
         rsServerData = moBusObj.execsp(msRemoteConnection, msEncryptedServerKey, "PROC_SEL_STATIC_DATA ('" & sTableName & "')", strError, False)
 
         If strError > "" Then
@@ -367,7 +364,6 @@ ErrFailed:
 
         'Check up on which tables need updated and update them if the remote is newer, process carried out via busobj
         'Get list of tables from remote system
-        rsServerModifiedTable = New ADOR.Recordset
         rsLocalModifiedTable = New ADODB.Recordset
 
         With rsLocalModifiedTable
@@ -595,7 +591,6 @@ ErrFailed:
             .ActiveConnection = Nothing
         End With
         rsModTemp = New ADOR.Recordset
-        rsRemote = New ADOR.Recordset
 
         Do While Not rsMod.EOF
 
@@ -824,7 +819,7 @@ ErrFailed:
         msServerID = "http://" & BrisaLinCommonclsGlobal_definst.Settings.Server & strPort
 
         msRemoteConnection = "uid=" & strUserName & ";pwd=" & strPassword
-        msTestServerAuthentic = Date.Parse(Date.Now()).ToString("T") & BrisaLinCommonclsGlobal_definst.AppTitle & computerName()
+        msTestServerAuthentic = Date.Now().ToString("T") & BrisaLinCommonclsGlobal_definst.AppTitle & computerName()
         msClientKey = "Client Challenge from BrisaLin" & Date.Now().ToString("MMM-yy")
         msGeneralKey = "BrisaLin"
 
@@ -948,7 +943,7 @@ ErrFailed:
         msServerID = "http://" & BrisaLinCommonclsGlobal_definst.Settings.Server & strPort
 
         msRemoteConnection = "uid=" & strUserName & ";pwd=" & strPassword
-        msTestServerAuthentic = Date.Parse(Date.Now()).ToString("T") & BrisaLinCommonclsGlobal_definst.AppTitle & computerName()
+        msTestServerAuthentic = Date.Now().ToString("T") & BrisaLinCommonclsGlobal_definst.AppTitle & computerName()
         msClientKey = "Client Challenge from BrisaLin" & Date.Now().ToString("MMM-yy")
         msGeneralKey = "BrisaLin"
 
@@ -1107,7 +1102,7 @@ ErrFailed:
         rsTemp = New ADODB.Recordset()
         rsRemote = New ADOR.Recordset
 
-        BrisaLinCommonclsGlobal_definst.ADOGlobalConn.Execute(("Update Farm Set FreeAreaYearsUsed=0, NoOfLicensesReqd=0"))
+        BrisaLinCommonclsGlobal_definst.ADOGlobalConn.Execute("Update Farm Set FreeAreaYearsUsed=0, NoOfLicensesReqd=0")
 
         BrisaLinCommonclsGlobal_definst.ADOGlobalConn.BeginTrans()
 
@@ -1333,7 +1328,7 @@ ErrFailed:
         msServerID = "http://" & BrisaLinCommonclsGlobal_definst.Settings.Server & strPort
 
         msRemoteConnection = "uid=" & strUsername & ";pwd=" & strPassword
-        msTestServerAuthentic = Date.Parse(Date.Now()).ToString("T") & BrisaLinCommonclsGlobal_definst.AppTitle & computerName()
+        msTestServerAuthentic = Date.Now().ToString("T") & BrisaLinCommonclsGlobal_definst.AppTitle & computerName()
         msClientKey = "Client Challenge from BrisaLin" & Date.Now().ToString("MMM-yy")
         msGeneralKey = "BrisaLin"
 
@@ -1484,8 +1479,6 @@ ErrFailed:
         Dim strError As String = ""
         Dim sbArgs As New StringBuilder
         Dim strSPArgs As String = ""
-
-        rsFencePost = New ADODB.Recordset()
 
         rsFencePost = cnn.Execute("qryFarmsUnderAccount")
 
@@ -1659,7 +1652,7 @@ ErrFailed:
 
                 If (intRequiredLicense > 0) And (rsFarms.Fields("NoOfLicensesReqd").Value > 0) Then
 
-                    rsFarms.Fields("FreeAreaAllowance").Value() += (BrisaLinCommonclsGlobal_definst.Settings.FREE_AREAS_PER_LICENSE * intRequiredLicense)
+                    rsFarms.Fields("FreeAreaAllowance").Value += (BrisaLinCommonclsGlobal_definst.Settings.FREE_AREAS_PER_LICENSE * intRequiredLicense)
 
                     If CDate(rsFarms.Fields("LicenseExpiry").Value) < Date.Today Then
                         rsFarms.Fields("LicenseExpiry").Value = Date.Today.AddMonths(BrisaLinCommonclsGlobal_definst.Settings.MONTHS_PER_LICENSE * intRequiredLicense)
@@ -1672,7 +1665,7 @@ ErrFailed:
                 If Not bCanOnlyHaveFullLicense Then
                     'Now let's calculate the UpgradeToFull effect (as a function of FAA effects)  - This is how many Free Areas to upgrade - an extra FAA multiplier !
                     If CInt(Val(rsFarms.Fields("License_UpgradeToFull").Value & "")) > 0 Then
-                        rsFarms.Fields("FreeAreaAllowance").Value() += (BrisaLinCommonclsGlobal_definst.Settings.FREE_AREAS_PER_LICENSE * rsFarms.Fields("License_UpgradeToFull").Value)
+                        rsFarms.Fields("FreeAreaAllowance").Value += (BrisaLinCommonclsGlobal_definst.Settings.FREE_AREAS_PER_LICENSE * rsFarms.Fields("License_UpgradeToFull").Value)
 
                         If CDate(rsFarms.Fields("LicenseExpiry").Value) < Date.Today Then
                             rsFarms.Fields("LicenseExpiry").Value = Date.Today.AddMonths(BrisaLinCommonclsGlobal_definst.Settings.MONTHS_PER_LICENSE * rsFarms.Fields("License_UpgradeToFull").Value)
@@ -1684,7 +1677,7 @@ ErrFailed:
                     Else
                         If CInt(Val(rsFarms.Fields("License_UpgradeToPhysical").Value & "")) > 0 Then
 
-                            rsFarms.Fields("FreeAreaAllowance").Value() += (1 * rsFarms.Fields("License_UpgradeToPhysical").Value)
+                            rsFarms.Fields("FreeAreaAllowance").Value += (1 * rsFarms.Fields("License_UpgradeToPhysical").Value)
 
                             If CDate(rsFarms.Fields("LicenseExpiry").Value) < Date.Today Then
                                 rsFarms.Fields("LicenseExpiry").Value = Date.Today.AddDays(BrisaLinCommonclsGlobal_definst.Settings.DAYS_PER_UPGRADETOPHYSICAL_LICENSE)
@@ -1696,7 +1689,7 @@ ErrFailed:
 
                         If CInt(Val(rsFarms.Fields("License_AnnualReports").Value & "")) > 0 Then
 
-                            rsFarms.Fields("FreeAreaAllowance").Value() += (1 * rsFarms.Fields("License_AnnualReports").Value)
+                            rsFarms.Fields("FreeAreaAllowance").Value += (1 * rsFarms.Fields("License_AnnualReports").Value)
 
                             If CDate(rsFarms.Fields("LicenseExpiry").Value) < Date.Today Then
                                 rsFarms.Fields("LicenseExpiry").Value = Date.Today.AddDays(BrisaLinCommonclsGlobal_definst.Settings.DAYS_PER_ANNUALREPORT_LICENSE)
@@ -1779,8 +1772,6 @@ ErrFailed:
 
         With cnn
             iFarmID = rsFencePost.Fields("MyFarm.ID").Value
-            rsTemp = New ADOR.Recordset
-
             rsTemp = moBusObj.execsp(msRemoteConnection, msEncryptedServerKey, "PROC_INS_ACC_TRANSACTION" & strSPArgs, strErrMsg, False)
 
             If rsTemp Is Nothing Then
@@ -1843,7 +1834,6 @@ ErrFailed:
         strVersion = My.Application.Info.Version.Major & "." & My.Application.Info.Version.Minor & "." & _
             My.Application.Info.Version.Revision
 
-        rsRemote = New ADOR.Recordset
         rsRemote = moBusObj.execsp(msRemoteConnection, msEncryptedServerKey, "PROC_SEL_MESSAGE('" & strVersion & "')", strError, False)
 
         If strError > "" Then
@@ -1929,7 +1919,7 @@ ErrFailed:
             End If
             msServerID = "http://" & BrisaLinCommonclsGlobal_definst.Settings.Server & strPort
             msRemoteConnection = "uid=" & strUserName & ";pwd=" & strPassword
-            msTestServerAuthentic = Date.Parse(Date.Now()).ToString("T") & BrisaLinCommonclsGlobal_definst.AppTitle & computerName()
+            msTestServerAuthentic = Date.Now().ToString("T") & BrisaLinCommonclsGlobal_definst.AppTitle & computerName()
             msClientKey = "Client Challenge from BrisaLin" & Date.Now().ToString("MMM-yy")
             msGeneralKey = "BrisaLin"
 
@@ -1953,7 +1943,6 @@ ErrFailed:
             End If
         End If
 
-        rsClientSq = New ADOR.Recordset
         dtPCdatetime = Date.Now()
 
         rsClientSq = moBusObj.ConnectedRS(Me.msRemoteConnection, Me.msEncryptedServerKey, "SELECT GetDate()", strError)
