@@ -5,7 +5,6 @@ Imports BrisaLinCommon
 <System.Runtime.InteropServices.ProgId("ClsSynchronise_NET.ClsSynchronise")> Partial Public Class ClsSynchronise
     Implements IDisposable
 
-    ' Public members
     Public Sub Sync(ByVal connection As String, Optional ByVal staticOnly As Boolean = False, Optional ByVal appPath As String = "", Optional ByVal appTitle As String = "", Optional ByVal statusBar As StatusStrip = Nothing, Optional ByVal progressBar As ProgressBar = Nothing)
         Dim oCursor As Cursor
         Dim iResult As Integer

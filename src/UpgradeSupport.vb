@@ -1,7 +1,7 @@
 Module UpgradeSupport
 
     ''' <summary>
-    ''' Shared ClsGlobal instance; this form uses its ADOGlobalConn and SynchroniseCancel.
+    ''' The ClsGlobal instance that the host hands to ClsSynchronise; the class and its forms share it.
     ''' </summary>
     Friend BrisaLinCommonclsGlobal_definst As BrisaLinCommon.ClsGlobal
 
