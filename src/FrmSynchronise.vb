@@ -232,8 +232,8 @@ ErrTrap:
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         ' Form.ActiveForm is Nothing while another program has focus, so this 200 ms check only
         ' pulls focus back from other forms of this application, and other software stays usable.
-        If Not Me.ActiveForm Is Nothing Then
-            If Me.ActiveForm.Name <> Me.Name Then
+        If Not Form.ActiveForm Is Nothing Then
+            If Form.ActiveForm.Name <> Me.Name Then
                 Me.Activate()
             End If
         End If
