@@ -1768,7 +1768,6 @@ ErrFailed:
         On Error GoTo ErrFailed
         Dim rsTemp As ADOR.Recordset
         Dim strMsg As String
-        Dim strSql As String
 
         With cnn
             iFarmID = rsFencePost.Fields("MyFarm.ID").Value
@@ -1798,8 +1797,7 @@ ErrFailed:
                         MessageBox.Show(strMsg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                         .RollbackTrans()
                         .Execute("UPDATE [Farm] SET [Purchase] = 0 WHERE ID = " & Str(iFarmID))
-                        strSql = "UPDATE [Year] SET [Calculate] = 0 WHERE FarmID=" & Str(iFarmID)
-                        .Execute(strSql)
+                        .Execute("UPDATE [Year] SET [Calculate] = 0 WHERE FarmID=" & Str(iFarmID))
                         GoTo ErrExit
 
 
